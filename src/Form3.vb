@@ -1,0 +1,24 @@
+Public Class Form3
+    Private ReadOnly username As Object
+    Private Sub UserName_Click(sender As Object, e As EventArgs)
+        Dim profileform As New Form
+    End Sub
+
+    Private Sub lOGbUT_Click(sender As Object, e As EventArgs)
+        MessageBox.Show("Are you sure you want to log out from this account?")
+
+        Dim loginForm As Object = Nothing
+        If TypeOf username Is b7K9Ty.Py7w2N.Form1 Then
+            loginForm.TextBox1.Clear()
+            loginForm.TextBox2.Clear()
+        End If
+
+        username.Show()
+    End Sub
+
+
+    Private Sub Cbut_Click(sender As Object, e As EventArgs)
+        Dim changeform As Object = New Object()
+        changeform.Show()
+    End Sub
+End Class
