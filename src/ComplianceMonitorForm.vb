@@ -186,7 +186,8 @@ Partial Public Class ComplianceMonitorForm
         ' The flag is read once per pass, so after monitoring is turned off the thread ends only
         ' once its current sleep finishes.
         While IsMonitoringActive
-            CheckCompliance()
+            ' The check touches the controls, so it runs on the window's thread.
+            Invoke(New Action(AddressOf CheckCompliance))
             ' The interval is in minutes and converted to milliseconds: the default 60 gives
             ' 3,600,000. The Integer product overflows above 35,791 minutes.
             Thread.Sleep(_auditIntervalMinutes * 60 * 1000)
@@ -203,7 +204,8 @@ Partial Public Class ComplianceMonitorForm
             If supplier.WeeklyHours > MaxWorkingHours Then
                 violations.Add($"Excessive working hours: {supplier.WeeklyHours} hours")
                 ' RaiseEvent runs handlers on the calling thread, so during monitoring they run on
-                ' the monitoring thread. Severities 2, 3, 4 and 1 equal the risk points
+                ' the window's thread, where the loop invokes the check. Severities 2, 3, 4 and 1
+                ' equal the risk points
                 ' IsSupplierHighRisk gives for the same checks.
                 RaiseEvent ComplianceViolationDetected(Me, New ComplianceViolationEventArgs(supplier.SupplierID, "Excessive Hours", 2, $"Weekly hours exceed {MaxWorkingHours}"))
             End If

@@ -998,14 +998,16 @@ Public Class DashboardForm
     End Structure
 
     Public Class EditPemesananForm
-        Private ReadOnly txtNama As Object
-        Private ReadOnly dtpTanggal As Object
-        Private ReadOnly cmbLapangan As Object
-        Private conn As New MySqlConnection()
+        Private txtNama As Object
+        Private dtpTanggal As Object
+        Private cmbLapangan As Object
+        Private conn As New MySqlConnection("server=localhost;user id=root;password=;database=db_futsal")
         Private cbLamaSewa As Object
         Private cmbStatus As Object
         Private txtTotalHarga As Object
         Public Property IdPemesanan As Integer
+        ' The user a new booking is made for
+        Public Property IdUser As Integer
         Public Property txtTelepon As Object
         Public Property dtpJamMulai As Object
 
@@ -1032,8 +1034,8 @@ Public Class DashboardForm
                             dtpJamMulai.Value = tanggal.Add(jamMulai)
                             Dim waktuSelesai As DateTime = tanggal.Add(jamSelesai)
 
-                            Dim totalJam As Integer = 51
-                            Dim totalMenit As Integer = 22
+                            Dim totalJam As Integer = (jamSelesai - jamMulai).Hours
+                            Dim totalMenit As Integer = (jamSelesai - jamMulai).Minutes
                             cbLamaSewa.SelectedItem = totalJam.ToString() & " Jam " & totalMenit.ToString() & " Menit"
                             ' This reverses the "+ 1" used when saving, so lapangan 1 selects
                             ' combo index 0.
@@ -1143,6 +1145,11 @@ Public Class DashboardForm
                     total_harga = @total_harga, 
                     status = @status 
                 WHERE id_pemesanan = @id"
+                ' A booking without an id is new, so it is inserted with the same values.
+                If IdPemesanan = 0 Then
+                    query = "INSERT INTO pemesanan (id_user, nama, no_telepon, tanggal, jam_mulai, jam_selesai, lapangan, total_harga, status) " &
+                            "VALUES (@id_user, @nama, @no_telepon, @tanggal, @jam_mulai, @jam_selesai, @lapangan, @total_harga, @status)"
+                End If
 
                 Using cmd As New MySqlCommand(query, conn)
                     cmd.Parameters.AddWithValue("@nama", txtNama.Text)
@@ -1154,11 +1161,13 @@ Public Class DashboardForm
                     cmd.Parameters.AddWithValue("@total_harga", totalHarga)
                     cmd.Parameters.AddWithValue("@status", cmbStatus.SelectedItem.ToString())
                     cmd.Parameters.AddWithValue("@id", IdPemesanan)
+                    cmd.Parameters.AddWithValue("@id_user", IdUser)
 
                     cmd.ExecuteNonQuery()
                 End Using
 
                 MessageBox.Show("Data berhasil diperbarui!", "Sukses", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Me.DialogResult = DialogResult.OK
 
             Catch ex As Exception
                 MessageBox.Show("Terjadi kesalahan: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1168,7 +1177,7 @@ Public Class DashboardForm
         End Sub
 
         Private Sub btnBack_Click(sender As Object, e As EventArgs)
-            txtTotalHarga.Close()
+            Me.Close()
         End Sub
 
         Private Sub cbLamaSewa_SelectedIndexChanged(sender As Object, e As EventArgs)

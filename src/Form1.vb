@@ -10,12 +10,12 @@ Partial Public Class Form1
     Private phoneNum_t As Object
     Private email_T As Object
     Private RePass_T As Object
-    Private ReadOnly Label12 As Object
-    Private ReadOnly password_T As Object
-    Private ReadOnly Fname_T As Object
-    Private ReadOnly ComboBox1 As Object
-    Private ReadOnly ComboBox2 As Object
-    Private ReadOnly answer_T As Object
+    Private Label12 As Object
+    Private password_T As Object
+    Private Fname_T As Object
+    Private ComboBox1 As Object
+    Private ComboBox2 As Object
+    Private answer_T As Object
 
     Private Sub Form1_Load(sender As Object, e As EventArgs)
         'Generating user ID
@@ -28,7 +28,7 @@ Partial Public Class Form1
     End Sub
     'sign up
     Private Sub Signup_Click(sender As Object, e As EventArgs)
-        Dim SignUpPage As Object = New Object()
+        Dim SignUpPage As Object = New Form1()
         SignUpPage.Show()
 
     End Sub
@@ -54,6 +54,18 @@ Partial Public Class Form1
 
         ' If the loop completes without finding a non-letter character, return true
         Return True
+    End Function
+
+    Private Function AllFieldsFilled() As Boolean
+        ' Every field that is stored must hold text or a chosen item
+        Dim textFields As Object() = {Fname_T, password_T, RePass_T, phoneNum_t, email_T, answer_T}
+        For Each field In textFields
+            If String.IsNullOrWhiteSpace(field.Text) Then
+                Return False
+            End If
+        Next
+
+        Return ComboBox1.SelectedIndex <> -1 AndAlso ComboBox2.SelectedIndex <> -1
     End Function
 
     Private Sub Button1_Click(sender As Object, e As EventArgs)
@@ -143,7 +155,7 @@ Partial Public Class Form1
 
                 MessageBox.Show("User information inserted successfully.")
                 MessageBox.Show("Remember your user id,your user id is: " & UID)
-                Dim accountInfoForm As Object = New Object()
+                Dim accountInfoForm As Object = New LabFlow.LabDataProcessor.clsLogin()
                 accountInfoForm.Show()
 
             Catch ex As Exception

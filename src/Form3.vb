@@ -7,8 +7,8 @@ Public Class Form3
     Private Sub lOGbUT_Click(sender As Object, e As EventArgs)
         MessageBox.Show("Are you sure you want to log out from this account?")
 
-        Dim loginForm As Object = Nothing
-        If TypeOf username Is b7K9Ty.Py7w2N.Form1 Then
+        Dim loginForm As LabFlow.LabDataProcessor.clsLogin = TryCast(username, LabFlow.LabDataProcessor.clsLogin)
+        If TypeOf username Is LabFlow.LabDataProcessor.clsLogin Then
             loginForm.TextBox1.Clear()
             loginForm.TextBox2.Clear()
         End If
@@ -18,7 +18,7 @@ Public Class Form3
 
 
     Private Sub Cbut_Click(sender As Object, e As EventArgs)
-        Dim changeform As Object = New Object()
+        Dim changeform As Object = New LabFlow.LabDataProcessor()
         changeform.Show()
     End Sub
 End Class

@@ -1,9 +1,9 @@
 Public Class HeroPanel
 
-    Private ReadOnly txtJyotei As Object
-    Private ReadOnly txtMaxHealth As Object
-    Private ReadOnly txtAttackDamage As Object
-    Private ReadOnly txtLevel As Object
+    Private txtJyotei As Object
+    Private txtMaxHealth As Object
+    Private txtAttackDamage As Object
+    Private txtLevel As Object
     Private joutei As Integer
     Private katei As Integer
     Private takasa As Integer
@@ -11,11 +11,11 @@ Public Class HeroPanel
     Private txtKatei As Object
     Private txtTakasa As Object
     Private lblMenseki As Object
-    Private hero As Object = New Object
+    Private hero As Object = New Hero
     Private txtMoney As Object
 
     Public Sub New()
-
+        InitializeComponent()
     End Sub
 
     ''' <summary>
@@ -38,12 +38,12 @@ Public Class HeroPanel
         ' レベルに応じた敵の選択
         Select Case hero.Level
             Case 1
-                enemy = New Object
+                enemy = New Slime
             Case 2
-                enemy = New Object
+                enemy = New Goblin
             ' Every level from 3 up, and any level below 1, lands here.
             Case Else
-                enemy = New Object
+                enemy = New Dragon
         End Select
 
         ' 戦闘処理

@@ -315,7 +315,7 @@ Public Class LabFlow
     End Sub
 
     Public Class LabDataProcessor ' Lab Test Data Processing Module
-        Private ReadOnly TextBox2 As Object
+        Private TextBox2 As Object
         Private TextBox1 As Object
         Private Label4 As Object
         Public Property Label2 As Object
@@ -554,7 +554,7 @@ Public Class LabFlow
         End Class
 
         Class clsLogin
-            Private TextBox1 As Object
+            Friend TextBox1 As Object
             Friend Shared TextBox2 As Object
             Private CheckBox1 As Object
 
@@ -565,13 +565,13 @@ Public Class LabFlow
             End Property
 
             Private Sub ForgetPassword_Click(sender As Object, e As EventArgs)
-                Dim f As New Object
+                Dim f As New LabDataProcessor
                 f.Show()
 
             End Sub
             Private Sub Login_Click(ByVal sender As Object, ByVal e As System.EventArgs)
                 ' Open the instructor form based on validation
-                Dim instructorForm As New Object
+                Dim instructorForm As New Form3(Me)
                 If ValidateForm() Then ' ValidateForm checks if both TextBoxes have content
                     Try
                         ' Use the SqlConnection's Using block to automatically dispose of resources

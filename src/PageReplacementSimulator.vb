@@ -129,7 +129,7 @@ Public Class PageReplacementSimulator
 
     Private Sub ShowAnimation(ByVal title As String, ByVal faultCount As Integer,
             ByVal steps As List(Of List(Of Integer)), ByVal faultFlags As List(Of Boolean))
-        With New Object
+        With New AnimationForm
             .SetData(title, faultCount, steps, String.Join(" ", pages), faultFlags)
             .ShowDialog()
         End With

@@ -13,8 +13,8 @@ Public Class Home
     ' Di kelas Home - variabel untuk menyimpan data pemesanan yang akan dicetak
     Private selectedPemesanan As Dictionary(Of String, String)
     Private connString As String = "server=localhost;user id=root;password=;database=db_futsal"
-    Private ReadOnly txtCari As Object
-    Private ReadOnly PrintPreviewDialog1 As Object
+    Private txtCari As Object
+    Private PrintPreviewDialog1 As Object
 
     Private Sub Home_Load(sender As Object, e As EventArgs)
         Dim userExists As Boolean = False
@@ -335,7 +335,7 @@ Public Class Home
     End Function
     Private Sub btnTambahSewa_Click(sender As Object, e As EventArgs)
         ' Buka form TambahSewa
-        Using tambahSewaForm As New TambahSewa()
+        Using tambahSewaForm As New DashboardForm.EditPemesananForm() With {.IdUser = LoggedInUserId}
             ' Jika form disewa berhasil disimpan (ada transaksi baru), refresh data grid view
             If tambahSewaForm.ShowDialog() = DialogResult.OK Then
                 ' The list is reloaded only when TambahSewa closes with OK; a cancelled form

@@ -1,4 +1,4 @@
-Public Class Student
+Public Class LabInspector
 
 	Public Property Name As String
 
