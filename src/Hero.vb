@@ -24,7 +24,7 @@ End Class
 
 ' レベル2の敵
 Public Class Goblin
-    Public Property Health As Integer = 120
+    Public Property Health As Integer = 110
     Public Property Attack As Integer = 15
 End Class
 
