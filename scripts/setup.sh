@@ -29,7 +29,7 @@ lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -E -v cups-pdf:/ -m lsb/usr/cups
 lpadmin -d PDF
 
 # The X display the windows open on
-if ! pgrep -x Xvfb >/dev/null; then
+if ! pgrep -f "Xvfb :99" >/dev/null; then
     setsid Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &
     sleep 1
 fi
