@@ -5,12 +5,18 @@ Imports BookingForm = DrataNor.DashboardForm.EditPemesananForm
 <TestFixture, Apartment(ApartmentState.STA)>
 Public Class FutsalTests
 
-    Private Shared ReadOnly Tomorrow As Date = Date.Today.AddDays(1)
+    ' A day far enough ahead to hold only the tests' bookings
+    Private Shared ReadOnly Later As Date = Date.Today.AddDays(300)
 
     ' A new name, so each test finds its own rows
     Private Shared Function NewName() As String
-        Return "Tim " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Return "Uji " & Guid.NewGuid().ToString("N").Substring(0, 8)
     End Function
+
+    <SetUp>
+    Public Sub RemoveTestBookings()
+        Db.Execute("db_futsal", "DELETE FROM pemesanan WHERE nama LIKE @p0", "Uji %")
+    End Sub
 
     Private Shared Function NewUser() As Integer
         Db.Execute("db_futsal", "INSERT INTO user_login () VALUES ()")
@@ -105,8 +111,8 @@ Public Class FutsalTests
     <Test>
     Public Sub SearchFiltersByNameIgnoringCase()
         Dim name = NewName()
-        StoreBooking(name, Tomorrow, "08:00", "09:00")
-        StoreBooking(NewName(), Tomorrow, "09:00", "10:00")
+        StoreBooking(name, Later, "08:00", "09:00")
+        StoreBooking(NewName(), Later, "09:00", "10:00")
         Dim user = NewUser()
         Using boxes As New Modals(), dashboardWindow = Dashboard(), homeWindow = Home(user)
             For Each window As Form In {dashboardWindow, homeWindow}
@@ -122,7 +128,7 @@ Public Class FutsalTests
     Public Sub DashboardAddsABooking()
         Dim name = NewName()
         Using boxes As New Modals(), window = Dashboard()
-            boxes.OnDialog = Book(name, "081234567890", Tomorrow, 20, 2, 3)
+            boxes.OnDialog = Book(name, "081234567890", Later, 20, 2, 3)
             DirectCast(Modals.Find(window, "btnAdd"), Button).PerformClick()
             Assert.That(boxes.Messages, [Is].EqualTo({"Sukses: Data berhasil diperbarui!"}))
             Assert.That(RowOf(window, name).Cells("JamSelesai").Value, [Is].EqualTo("22:00"))
@@ -133,10 +139,10 @@ Public Class FutsalTests
     <Test>
     Public Sub DashboardEditsABooking()
         Dim name = NewName()
-        StoreBooking(name, Tomorrow, "06:00", "08:00", 2)
+        StoreBooking(name, Later, "06:00", "08:00", 2)
         Using boxes As New Modals(), window = Dashboard()
             Dim seen As New Dictionary(Of String, String)
-            boxes.OnDialog = Book(name & " baru", "0812345678", Tomorrow, 6, 1, 2, seen)
+            boxes.OnDialog = Book(name & " baru", "0812345678", Later, 6, 1, 2, seen)
             ClickCell(window, RowOf(window, name), "Edit")
             Assert.That(seen.Values, [Is].EqualTo({name, "081234567890", "2 Jam 0 Menit", "Lapangan 2", "Belum Bayar"}))
             Assert.That(RowOf(window, name & " baru").Cells("JamSelesai").Value, [Is].EqualTo("07:00"))
@@ -147,7 +153,7 @@ Public Class FutsalTests
     <Test>
     Public Sub OverlappingBookingsClash()
         Dim name = NewName()
-        Dim day = Date.Today.AddDays(2)
+        Dim day = Later.AddDays(1)
         StoreBooking(name, day, "10:00", "12:00", 3)
         Using boxes As New Modals(), window = Dashboard()
             For Each attempt In {Tuple.Create(11, 3, True), Tuple.Create(9, 3, True), Tuple.Create(12, 3, False), Tuple.Create(10, 2, False)}
@@ -164,10 +170,10 @@ Public Class FutsalTests
     <Test>
     Public Sub BookingChecksItsFields()
         Using boxes As New Modals(), window = Dashboard()
-            For Each attempt In {Tuple.Create("", "081234567890", Tomorrow, "Peringatan: Semua data harus diisi!"),
-                                 Tuple.Create(NewName(), "08123456789a", Tomorrow, "Peringatan: Nomor telepon hanya boleh mengandung angka."),
-                                 Tuple.Create(NewName(), "081234567", Tomorrow, "Peringatan: Nomor telepon harus terdiri dari 10 hingga 15 digit."),
-                                 Tuple.Create(NewName(), "0812345678901234", Tomorrow, "Peringatan: Nomor telepon harus terdiri dari 10 hingga 15 digit."),
+            For Each attempt In {Tuple.Create("", "081234567890", Later, "Peringatan: Semua data harus diisi!"),
+                                 Tuple.Create(NewName(), "08123456789a", Later, "Peringatan: Nomor telepon hanya boleh mengandung angka."),
+                                 Tuple.Create(NewName(), "081234567", Later, "Peringatan: Nomor telepon harus terdiri dari 10 hingga 15 digit."),
+                                 Tuple.Create(NewName(), "0812345678901234", Later, "Peringatan: Nomor telepon harus terdiri dari 10 hingga 15 digit."),
                                  Tuple.Create(NewName(), "081234567890", Date.Today.AddDays(-1), "Peringatan: Tanggal pemesanan tidak boleh di masa lalu.")}
                 boxes.Messages.Clear()
                 boxes.OnDialog = Book(attempt.Item1, attempt.Item2, attempt.Item3, 15, 1, 1)
@@ -181,7 +187,7 @@ Public Class FutsalTests
     <Test>
     Public Sub DashboardDeletesAfterYes()
         Dim name = NewName()
-        StoreBooking(name, Tomorrow, "06:00", "07:00")
+        StoreBooking(name, Later, "06:00", "07:00")
         Using boxes As New Modals(), window = Dashboard()
             boxes.Answer = "Yes"
             ClickCell(window, RowOf(window, name), "Delete")
@@ -194,7 +200,7 @@ Public Class FutsalTests
     <Test>
     Public Sub DashboardPrintsTwentyFiveRowsAPage()
         For i As Integer = 1 To 26
-            StoreBooking(NewName(), Tomorrow, "05:00", "06:00")
+            StoreBooking(NewName(), Later, "05:00", "06:00")
         Next
         Using boxes As New Modals(), window = Dashboard()
             Dim pages As New List(Of Integer)
@@ -223,14 +229,14 @@ Public Class FutsalTests
     <Test>
     Public Sub HomeListsAndRefreshesBookings()
         Dim name = NewName()
-        StoreBooking(name, Tomorrow, "07:00", "08:00")
+        StoreBooking(name, Later, "07:00", "08:00")
         Using boxes As New Modals(), window = Home(NewUser())
             Assert.That(RowOf(window, name).Cells("TotalHarga").Value, [Is].EqualTo("Rp. " & 200000D.ToString("N0")))
-            Dim later = NewName()
-            StoreBooking(later, Tomorrow, "08:00", "09:00")
-            Assert.That(RowOf(window, later), [Is].Null)
+            Dim added = NewName()
+            StoreBooking(added, Later, "08:00", "09:00")
+            Assert.That(RowOf(window, added), [Is].Null)
             DirectCast(Modals.Find(window, "btnRefresh"), Button).PerformClick()
-            Assert.That(RowOf(window, later), [Is].Not.Null)
+            Assert.That(RowOf(window, added), [Is].Not.Null)
         End Using
     End Sub
 
@@ -239,7 +245,7 @@ Public Class FutsalTests
         Dim name = NewName()
         Dim user = NewUser()
         Using boxes As New Modals(), window = Home(user)
-            boxes.OnDialog = Book(name, "081234567890", Tomorrow, 18, 3, 2)
+            boxes.OnDialog = Book(name, "081234567890", Later, 18, 3, 2)
             DirectCast(Modals.Find(window, "btnTambahSewa"), Button).PerformClick()
             Assert.That(RowOf(window, name).Cells("JamSelesai").Value, [Is].EqualTo("21:00"))
             Assert.That(Db.Scalar("db_futsal", "SELECT id_user FROM pemesanan WHERE nama = @p0", name), [Is].EqualTo(user))
@@ -252,7 +258,7 @@ Public Class FutsalTests
         Using boxes As New Modals(), window = Home(user)
             DirectCast(Modals.Find(window, "btnPrintStruk"), Button).PerformClick()
             Assert.That(boxes.Messages, [Is].EqualTo({"Info: Tidak ada pemesanan yang bisa dicetak."}))
-            StoreBooking(NewName(), Tomorrow, "07:00", "08:00", 1, user)
+            StoreBooking(NewName(), Later, "07:00", "08:00", 1, user)
             Dim pages As New List(Of Integer)
             boxes.OnDialog = PreviewPages(pages)
             DirectCast(Modals.Find(window, "btnPrintStruk"), Button).PerformClick()
