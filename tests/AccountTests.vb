@@ -33,7 +33,7 @@ Public Class AccountTests
         DirectCast(Modals.Find(window, name), Button).PerformClick()
     End Sub
 
-    Private Shared Function LogIn(boxes As Modals, uid As String, password As String) As LoginWindow
+    Private Shared Function LogIn(uid As String, password As String) As LoginWindow
         Dim window As New LoginWindow()
         window.Show()
         Modals.Find(window, "TextBox1").Text = uid
@@ -51,7 +51,6 @@ Public Class AccountTests
             Assert.That(boxes.Messages, [Is].EqualTo({": User information inserted successfully.", ": Remember your user id,your user id is: " & uid}))
             Assert.That(Db.Scalar("TMS", "SELECT CONCAT(Full_Name, email, phone, gender) FROM New_Login WHERE User_ID = @p0", uid), [Is].EqualTo("Anaana@example.com9876543210Female"))
             Assert.That(Db.Scalar("TMS", "SELECT CONCAT(PASSWORD, ANSWER) FROM ULOGIN WHERE UID = @p0", uid), [Is].EqualTo("Secret1Rex"))
-            boxes.Opened.Clear()
             Assert.That(Modals.WaitFor(Function() boxes.Opened.OfType(Of LoginWindow).Any()), [Is].True)
         End Using
     End Sub
@@ -125,7 +124,7 @@ Public Class AccountTests
     <Test>
     Public Sub LoginOpensTheMenu()
         StoreAccount()
-        Using boxes As New Modals(), window = LogIn(boxes, "5000", "Secret1")
+        Using boxes As New Modals(), window = LogIn("5000", "Secret1")
             Assert.That(boxes.Messages, [Is].EqualTo({": Login Succesfully"}))
             Assert.That(Modals.WaitFor(Function() boxes.Opened.OfType(Of Form3).Any()), [Is].True)
         End Using
@@ -135,9 +134,9 @@ Public Class AccountTests
     Public Sub LoginRefusesWrongPasswordsCaseChangesAndEmptyBoxes()
         StoreAccount()
         Using boxes As New Modals()
-            LogIn(boxes, "5000", "Secret2")
-            LogIn(boxes, "5000", "secret1")
-            LogIn(boxes, "5000", "")
+            LogIn("5000", "Secret2")
+            LogIn("5000", "secret1")
+            LogIn("5000", "")
             Assert.That(boxes.Messages, [Is].EqualTo({
                 ": Invalid login. Please enter valid credentials and try again.",
                 ": Invalid login. Please enter valid credentials and try again.",

@@ -12,7 +12,7 @@ Public NotInheritable Class Modals
     Public Property Answer As String = "OK"
     ' Acts on any other modal window on each look; True closes it.
     Public Property OnDialog As Func(Of Form, Boolean)
-    ' The windows opened but not shown modally, for the test to close
+    ' The windows a click opened without a dialog; Dispose closes them with the rest
     Public ReadOnly Opened As New List(Of Form)
 
     Private ReadOnly timer As New Windows.Forms.Timer With {.Interval = 50}
