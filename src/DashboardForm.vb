@@ -368,9 +368,9 @@ Public Class DashboardForm
             Dim tanggalValue As String = If(row.Cells("Tanggal").Value IsNot Nothing, row.Cells("Tanggal").Value.ToString(), "")
             ' Mencoba konversi ke DateTime jika formatnya bukan string
             Dim tanggalDate As DateTime
-            ' The grid stores the date as "dd/MM/yyyy" text, and TryParse reads it with the
-            ' current culture's rules. If parsing fails, the grid text is printed unchanged.
-            If DateTime.TryParse(tanggalValue, tanggalDate) Then
+            ' The grid stores the date as "dd/MM/yyyy" text, and it is read back in that same
+            ' format. If parsing fails, the grid text is printed unchanged.
+            If DateTime.TryParseExact(tanggalValue, "dd/MM/yyyy", CultureInfo.InvariantCulture, DateTimeStyles.None, tanggalDate) Then
                 rowValues.Add(tanggalDate.ToString("dd MMM yyyy"))
             Else
                 rowValues.Add(tanggalValue)

@@ -555,7 +555,7 @@ Public Class LabFlow
 
         Class clsLogin
             Friend TextBox1 As Object
-            Friend Shared TextBox2 As Object
+            Friend TextBox2 As Object
             Private CheckBox1 As Object
 
             Public ReadOnly Property UsernameTextBoxText As String

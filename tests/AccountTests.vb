@@ -121,12 +121,28 @@ Public Class AccountTests
         End Using
     End Sub
 
+    ' Two login windows open, filled before either logs in
+    Private Shared Function TwoLoginWindows() As LoginWindow()
+        Dim windows = {New LoginWindow(), New LoginWindow()}
+        For Each account In {Tuple.Create(windows(0), "5000", "Secret1"), Tuple.Create(windows(1), "5001", "Other2")}
+            account.Item1.Show()
+            Modals.Find(account.Item1, "TextBox1").Text = account.Item2
+            Modals.Find(account.Item1, "TextBox2").Text = account.Item3
+        Next
+        Return windows
+    End Function
+
     <Test>
-    Public Sub LoginOpensTheMenu()
+    Public Sub EachLoginWindowLogsInWithItsOwnBoxes()
         StoreAccount()
-        Using boxes As New Modals(), window = LogIn("5000", "Secret1")
-            Assert.That(boxes.Messages, [Is].EqualTo({": Login Succesfully"}))
-            Assert.That(Modals.WaitFor(Function() boxes.Opened.OfType(Of Form3).Any()), [Is].True)
+        Db.Execute("TMS", "DELETE FROM ULOGIN WHERE UID = @p0", "5001")
+        Db.Execute("TMS", "INSERT INTO ULOGIN (UID, PASSWORD) VALUES (@p0, @p1)", "5001", "Other2")
+        Using boxes As New Modals()
+            For Each window In TwoLoginWindows()
+                Click(window, "Login")
+            Next
+            Assert.That(boxes.Messages, [Is].EqualTo({": Login Succesfully", ": Login Succesfully"}))
+            Assert.That(Modals.WaitFor(Function() boxes.Opened.OfType(Of Form3).Count() = 2), [Is].True)
         End Using
     End Sub
 
@@ -179,15 +195,15 @@ Public Class AccountTests
 
     <Test>
     Public Sub MenuLogsOutToTheLoginWindowAndOpensThePasswordWindow()
-        Using boxes As New Modals(), login As New LoginWindow(), menu As New Form3(login)
-            login.Show()
-            Modals.Find(login, "TextBox1").Text = "5000"
-            Modals.Find(login, "TextBox2").Text = "Secret1"
+        Using boxes As New Modals()
+            Dim logins = TwoLoginWindows()
+            Dim login = logins(0), menu As New Form3(login)
             login.Hide()
             menu.Show()
             Click(menu, "lOGbUT")
             Assert.That(boxes.Messages, [Is].EqualTo({": Are you sure you want to log out from this account?"}))
             Assert.That(Modals.Find(login, "TextBox1").Text & Modals.Find(login, "TextBox2").Text, [Is].Empty)
+            Assert.That(Modals.Find(logins(1), "TextBox1").Text & Modals.Find(logins(1), "TextBox2").Text, [Is].EqualTo("5001Other2"))
             Assert.That(login.Visible, [Is].True)
             Click(menu, "Cbut")
             Assert.That(Modals.WaitFor(Function() boxes.Opened.OfType(Of PasswordWindow).Any(Function(w) w.Visible)), [Is].True)
