@@ -26,7 +26,7 @@ Module Program
                 Console.WriteLine("Usage: DrataNor WINDOW [ARGS]")
                 Console.WriteLine("  login                 the login window")
                 Console.WriteLine("  signup                the sign-up window")
-                Console.WriteLine("  home USERID           the futsal bookings of one user")
+                Console.WriteLine("  home USERID           the futsal schedule, with one user's bookings and receipt")
                 Console.WriteLine("  dashboard             the futsal booking dashboard")
                 Console.WriteLine("  compliance            the labor ethics compliance monitor")
                 Console.WriteLine("  hero                  the hero panel")

@@ -33,14 +33,18 @@ Public Class AccountTests
         DirectCast(Modals.Find(window, name), Button).PerformClick()
     End Sub
 
-    Private Shared Function LogIn(uid As String, password As String) As LoginWindow
+    ' A login window as a user fills it in
+    Private Shared Function FilledLogin(uid As String, password As String) As LoginWindow
         Dim window As New LoginWindow()
         window.Show()
         Modals.Find(window, "TextBox1").Text = uid
         Modals.Find(window, "TextBox2").Text = password
-        Click(window, "Login")
         Return window
     End Function
+
+    Private Shared Sub LogIn(uid As String, password As String)
+        Click(FilledLogin(uid, password), "Login")
+    End Sub
 
     <Test>
     Public Sub SignUpStoresTheAccountAndOpensTheLogin()
@@ -123,13 +127,7 @@ Public Class AccountTests
 
     ' Two login windows open, filled before either logs in
     Private Shared Function TwoLoginWindows() As LoginWindow()
-        Dim windows = {New LoginWindow(), New LoginWindow()}
-        For Each account In {Tuple.Create(windows(0), "5000", "Secret1"), Tuple.Create(windows(1), "5001", "Other2")}
-            account.Item1.Show()
-            Modals.Find(account.Item1, "TextBox1").Text = account.Item2
-            Modals.Find(account.Item1, "TextBox2").Text = account.Item3
-        Next
-        Return windows
+        Return {FilledLogin("5000", "Secret1"), FilledLogin("5001", "Other2")}
     End Function
 
     <Test>
