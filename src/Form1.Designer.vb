@@ -34,6 +34,7 @@ Partial Class Form1
         Label12 = New Label With {.Name = "Label12", .Location = New Point(270, 63), .Size = New Size(170, 20)}
 
         Dim passwordBox As New TextBox With {.Name = "password_T", .Location = New Point(160, 100), .Size = New Size(260, 20), .UseSystemPasswordChar = True}
+        AddHandler passwordBox.TextChanged, AddressOf RePass_T_TextChanged
         password_T = passwordBox
 
         Dim rePassBox As New TextBox With {.Name = "RePass_T", .Location = New Point(160, 140), .Size = New Size(260, 20), .UseSystemPasswordChar = True}

@@ -38,7 +38,7 @@ Partial Public Class Form1
     End Sub
 
     Public Function IsValidEmail(email As String) As Boolean
-        Dim pattern As String = "^([\w\.\-]+)@([\w\-]+)((\.(\w){2,3})+)$"
+        Dim pattern As String = "^([\w\.\-]+)@([\w\-]+)((\.(\w){2,})+)$"
         Dim emailRegex As Regex = New Regex(pattern)
         Return emailRegex.IsMatch(email)
     End Function
@@ -178,8 +178,9 @@ Partial Public Class Form1
     End Function
 
     Private Sub Clear_Click(sender As Object, e As EventArgs)
-        MessageBox.Show("Are you sure you want to reset?")
-        ResetFields()
+        If MessageBox.Show("Are you sure you want to reset?", "", MessageBoxButtons.YesNo) = DialogResult.Yes Then
+            ResetFields()
+        End If
     End Sub
     Private Sub ResetFields()
         ' Reset values to default state

@@ -5,7 +5,7 @@ Public Class Form3
     End Sub
 
     Private Sub lOGbUT_Click(sender As Object, e As EventArgs)
-        MessageBox.Show("Are you sure you want to log out from this account?")
+        If MessageBox.Show("Are you sure you want to log out from this account?", "", MessageBoxButtons.YesNo) <> DialogResult.Yes Then Return
 
         Dim loginForm As LabFlow.LabDataProcessor.clsLogin = TryCast(username, LabFlow.LabDataProcessor.clsLogin)
         If TypeOf username Is LabFlow.LabDataProcessor.clsLogin Then

@@ -18,6 +18,8 @@ Public Class LabFlow
     Private _trainingMode As Boolean
     Private _simulatedResults As New System.Collections.Generic.Dictionary(Of LabTestType, Double)
     Private _eventLog As New System.Collections.Generic.List(Of String)
+    ' Tests may run in the background, so the results and the log are read and written under this lock
+    Private ReadOnly _sync As New Object
 
     ' Public properties
     Public Property CurrentInspector As LabInspector
@@ -111,7 +113,9 @@ Public Class LabFlow
             RaiseEvent TestStarted(testType)
 
             Dim testScore As Double = SimulateTestResult(testType)
-            _simulatedResults(testType) = testScore
+            SyncLock _sync
+                _simulatedResults(testType) = testScore
+            End SyncLock
             RaiseEvent TestCompleted(testType, testScore)
             LogEvent($"Test '{testType}' completed with result: {testScore:F2}")
 
@@ -126,30 +130,36 @@ Public Class LabFlow
 
     Public Sub PrintSummary()
         Console.WriteLine("=== Test Summary ===")
-        For Each entry In _simulatedResults
-            Dim line As String = $"{entry.Key}: {entry.Value:F2}"
-            If entry.Value < GetPassThreshold(entry.Key) Then
-                line &= " ❌ Failed"
-            Else
-                line &= " ✅ Passed"
-            End If
-            Console.WriteLine(line)
-        Next
+        SyncLock _sync
+            For Each entry In _simulatedResults
+                Dim line As String = $"{entry.Key}: {entry.Value:F2}"
+                If entry.Value < GetPassThreshold(entry.Key) Then
+                    line &= " ❌ Failed"
+                Else
+                    line &= " ✅ Passed"
+                End If
+                Console.WriteLine(line)
+            Next
+        End SyncLock
         Console.WriteLine("====================")
     End Sub
 
     Public Sub ResetLab()
-        _simulatedResults.Clear()
-        _eventLog.Clear()
+        SyncLock _sync
+            _simulatedResults.Clear()
+            _eventLog.Clear()
+        End SyncLock
         _testSessionStatus = SessionStatus.NotStarted
         LogEvent("Lab reset complete.")
     End Sub
 
     Public Sub SaveSessionLog(filePath As String)
         Using writer As New System.IO.StreamWriter(filePath)
-            For Each logEntry In _eventLog
-                writer.WriteLine(logEntry)
-            Next
+            SyncLock _sync
+                For Each logEntry In _eventLog
+                    writer.WriteLine(logEntry)
+                Next
+            End SyncLock
         End Using
         LogEvent("Session log saved to " & filePath)
     End Sub
@@ -161,9 +171,11 @@ Public Class LabFlow
 
         ResetLab()
         Using reader As New System.IO.StreamReader(filePath)
-            While Not reader.EndOfStream
-                _eventLog.Add(reader.ReadLine())
-            End While
+            SyncLock _sync
+                While Not reader.EndOfStream
+                    _eventLog.Add(reader.ReadLine())
+                End While
+            End SyncLock
         End Using
         LogEvent("Session loaded from " & filePath)
     End Sub
@@ -232,22 +244,26 @@ Public Class LabFlow
 
     Public Function AllTestsPassed() As Boolean
         Dim allPassed As Boolean = True
-        For Each test In _simulatedResults
-            If test.Value < GetPassThreshold(test.Key) Then
-                allPassed = False
-                Exit For
-            End If
-        Next
+        SyncLock _sync
+            For Each test In _simulatedResults
+                If test.Value < GetPassThreshold(test.Key) Then
+                    allPassed = False
+                    Exit For
+                End If
+            Next
+        End SyncLock
         Return allPassed
     End Function
 
     Public Function GetAverageResult() As Double
-        If _simulatedResults.Count = 0 Then Return 0
-        Dim total As Double = 0
-        For Each test In _simulatedResults
-            total += test.Value
-        Next
-        Return Math.Round(total / _simulatedResults.Count, 2)
+        SyncLock _sync
+            If _simulatedResults.Count = 0 Then Return 0
+            Dim total As Double = 0
+            For Each test In _simulatedResults
+                total += test.Value
+            Next
+            Return Math.Round(total / _simulatedResults.Count, 2)
+        End SyncLock
     End Function
 
     Public Function IsInspectorCertified(inspector As LabInspector) As Boolean
@@ -263,11 +279,13 @@ Public Class LabFlow
     Public Function GetFailedTests() As List(Of LabTestType)
         Dim failedTests As List(Of LabTestType) = New List(Of LabTestType)()
 
-        For Each entry In _simulatedResults
-            If entry.Value < GetPassThreshold(entry.Key) Then
-                failedTests.Add(entry.Key)
-            End If
-        Next
+        SyncLock _sync
+            For Each entry In _simulatedResults
+                If entry.Value < GetPassThreshold(entry.Key) Then
+                    failedTests.Add(entry.Key)
+                End If
+            Next
+        End SyncLock
 
         Return failedTests
     End Function
@@ -276,17 +294,19 @@ Public Class LabFlow
         Dim report As StringBuilder = New StringBuilder()
 
         report.AppendLine("<LabReport>")
-        report.AppendLine($"<Inspector>{CurrentInspector.Name}</Inspector>")
+        report.AppendLine($"<Inspector>{System.Security.SecurityElement.Escape(CurrentInspector?.Name)}</Inspector>")
         report.AppendLine($"<Timestamp>{System.DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss")}</Timestamp>")
         report.AppendLine("<Tests>")
 
-        For Each entry In _simulatedResults
-            report.AppendLine("<Test>")
-            report.AppendLine($"<Name>{entry.Key.ToString()}</Name>")
-            report.AppendLine($"<Result>{entry.Value:F2}</Result>")
-            report.AppendLine($"<Passed>{If(entry.Value >= GetPassThreshold(entry.Key), "Yes", "No")}</Passed>")
-            report.AppendLine("</Test>")
-        Next
+        SyncLock _sync
+            For Each entry In _simulatedResults
+                report.AppendLine("<Test>")
+                report.AppendLine($"<Name>{entry.Key.ToString()}</Name>")
+                report.AppendLine($"<Result>{entry.Value:F2}</Result>")
+                report.AppendLine($"<Passed>{If(entry.Value >= GetPassThreshold(entry.Key), "Yes", "No")}</Passed>")
+                report.AppendLine("</Test>")
+            Next
+        End SyncLock
 
         report.AppendLine("</Tests>")
         report.AppendLine("</LabReport>")
@@ -297,11 +317,15 @@ Public Class LabFlow
     '-------------LINQ Implementation-------------
 
     Public Function HasResults() As Boolean
-        Return _simulatedResults.Values.Any(Function(value) value > 0)
+        SyncLock _sync
+            Return _simulatedResults.Values.Any(Function(value) value > 0)
+        End SyncLock
     End Function
 
     Private Sub LogEvent(message As String)
-        _eventLog.Add($"{DateTime.Now} - {message}")
+        SyncLock _sync
+            _eventLog.Add($"{DateTime.Now} - {message}")
+        End SyncLock
     End Sub
 
     Public Sub RunTestsInBackground(testTypes As List(Of LabTestType))
@@ -464,7 +488,7 @@ Public Class LabFlow
 
         Public Sub RunParallelTests(testNames As List(Of String))
             Parallel.ForEach(testNames, Sub(test)
-                                            Dim rng As New Random()
+                                            Dim rng As New Random(Guid.NewGuid().GetHashCode())
                                             Dim result As Double = Math.Round(rng.NextDouble() * 100, 2)
                                             Console.WriteLine($"Test: {test} | Result: {result}")
                                         End Sub)
@@ -474,7 +498,7 @@ Public Class LabFlow
             If score >= 90 Then
                 Return True
             ElseIf score >= 80 Then
-                Return False
+                Return True
             ElseIf score >= 70 Then
                 Return True
             Else
@@ -505,7 +529,7 @@ Public Class LabFlow
 
         Public Function SummarizeResults(ByVal testResults As Dictionary(Of String, Double)) As Object
             Dim count = testResults.Count
-            Dim average = Math.Round(testResults.Average(Function(t) t.Value), 2)
+            Dim average = If(count = 0, 0, Math.Round(testResults.Average(Function(t) t.Value), 2))
             Dim failedTests = (From result In testResults
                                Where result.Value < 75
                                Select result.Key).ToList()

@@ -97,7 +97,7 @@ Public Class AccountTests
 
     <Test>
     Public Sub ClearResetsTheFields()
-        Using boxes As New Modals(), window = SignUp()
+        Using boxes As New Modals() With {.Answer = "Yes"}, window = SignUp()
             Click(window, "Clear")
             Assert.That(boxes.Messages.First(), [Is].EqualTo(": Are you sure you want to reset?"))
             For Each name In {"Fname_T", "password_T", "RePass_T", "phoneNum_t", "email_T", "answer_T"}
@@ -198,8 +198,13 @@ Public Class AccountTests
             Dim login = logins(0), menu As New Form3(login)
             login.Hide()
             menu.Show()
+            boxes.Answer = "No"
             Click(menu, "lOGbUT")
-            Assert.That(boxes.Messages, [Is].EqualTo({": Are you sure you want to log out from this account?"}))
+            Assert.That(Modals.Find(login, "TextBox1").Text & Modals.Find(login, "TextBox2").Text, [Is].EqualTo("5000Secret1"))
+            Assert.That(login.Visible, [Is].False)
+            boxes.Answer = "Yes"
+            Click(menu, "lOGbUT")
+            Assert.That(boxes.Messages, [Is].EqualTo({": Are you sure you want to log out from this account?", ": Are you sure you want to log out from this account?"}))
             Assert.That(Modals.Find(login, "TextBox1").Text & Modals.Find(login, "TextBox2").Text, [Is].Empty)
             Assert.That(Modals.Find(logins(1), "TextBox1").Text & Modals.Find(logins(1), "TextBox2").Text, [Is].EqualTo("5001Other2"))
             Assert.That(login.Visible, [Is].True)

@@ -129,8 +129,20 @@ Public Class LabFlowTests
         Assert.Throws(Of FileNotFoundException)(Sub() loaded.LoadSession(path & ".missing"))
 
         Dim background As New LabFlow()
-        background.RunTestsInBackground(New List(Of TestType) From {TestType.HardnessTest, TestType.ImpactTesting})
-        Assert.That(Modals.WaitFor(Function() background.SimulatedResults.Count = 2), [Is].True)
+        background.StartSession(Certified())
+        background.RunTestsInBackground(Rules.Keys.Take(5).ToList())
+        ' The caller prints the summary and logs events while the tests run
+        Dim console = System.Console.Out
+        System.Console.SetOut(TextWriter.Null)
+        Dim deadline = DateTime.Now.AddSeconds(10)
+        While background.SimulatedResults.Count < 5 AndAlso DateTime.Now < deadline
+            background.PrintSummary()
+            background.GenerateXmlReport()
+            background.SetLabEnvironment("North")
+        End While
+        System.Console.SetOut(console)
+        Assert.That(background.SimulatedResults.Count, [Is].EqualTo(5))
+        Assert.That(background.EventLog.Where(Function(line) line.Contains("completed with result")).Count(), [Is].EqualTo(5))
     End Sub
 
     <Test>
@@ -140,7 +152,7 @@ Public Class LabFlowTests
             Assert.That(processor.GetFailingScores(scores).Keys, [Is].EqualTo({"Hardness", "Impact"}))
             Assert.That({74.9, 75, 100, 100.1}.Select(Function(s) processor.IsPassingScore(s)), [Is].EqualTo({False, True, True, False}))
             Assert.That({0.9, 1, 2, 2.1}.Select(Function(s) processor.IsWithinRange(s, 1, 2)), [Is].EqualTo({False, True, True, False}))
-            Assert.That({95, 85, 75, 65}.Select(Function(s) processor.EvaluateScoreBand(s)), [Is].EqualTo({True, False, True, False}))
+            Assert.That({95, 85, 75, 65}.Select(Function(s) processor.EvaluateScoreBand(s)), [Is].EqualTo({True, True, True, False}))
             Dim summary = processor.SummarizeResults(scores)
             Assert.That(summary.Count, [Is].EqualTo(3))
             Assert.That(summary.AverageScore, [Is].EqualTo(75.63))
