@@ -19,6 +19,8 @@ Partial Public Class ComplianceMonitorForm
     Private _lastCheckTime As DateTime
     Private _complianceScoreThreshold As Double = 80.0
     Private _auditIntervalMinutes As Integer = 60
+    ' The loop of the latest start; an older loop ends when it wakes
+    Private _monitoringThread As Thread
 
     ' Properties
     Public Property MaxWorkingHours As Integer
@@ -161,6 +163,7 @@ Partial Public Class ComplianceMonitorForm
     ' Start background monitoring
     Private Sub StartBackgroundMonitoring()
         Dim monitoringThread As New Thread(AddressOf MonitorComplianceLoop)
+        _monitoringThread = monitoringThread
         ' A background thread does not keep the process alive after the form closes.
         monitoringThread.IsBackground = True
         monitoringThread.Start()
@@ -184,8 +187,9 @@ Partial Public Class ComplianceMonitorForm
     ' Continuous compliance check loop
     Private Sub MonitorComplianceLoop()
         ' The flag is read once per pass, so after monitoring is turned off the thread ends only
-        ' once its current sleep finishes.
-        While IsMonitoringActive
+        ' once its current sleep finishes. A loop that wakes after monitoring was stopped and
+        ' started again ends too, so only the newest loop runs the checks.
+        While IsMonitoringActive AndAlso Thread.CurrentThread Is _monitoringThread
             ' The check touches the controls, so it runs on the window's thread.
             Invoke(New Action(AddressOf CheckCompliance))
             ' The interval is in minutes and converted to milliseconds: the default 60 gives
@@ -452,11 +456,12 @@ Partial Public Class ComplianceMonitorForm
 
     Private Sub ProcessLargeDataset()
         Dim iteration As Integer
+        Dim storedScores = _supplierData.ToDictionary(Function(entry) entry.Key, Function(entry) entry.Value.ComplianceScore)
         For iteration = 1 To 1000
             ' ToList takes a snapshot, so storing a record back by key inside the loop does not
             ' disturb the enumeration.
             For Each currentSupplier In _supplierData.Values.ToList()
-                Dim tempScore As Double = currentSupplier.ComplianceScore
+                Dim tempScore As Double = storedScores(currentSupplier.SupplierID)
                 Dim hoursOk As Boolean = currentSupplier.WeeklyHours <= MaxWorkingHours
                 Dim wageOk As Boolean = currentSupplier.WagePerHour >= MinWage
                 Dim safetyOk As Boolean = currentSupplier.SafetyIncidents <= SafetyIncidentThreshold
@@ -485,9 +490,8 @@ Partial Public Class ComplianceMonitorForm
                 ' Assigning the structure copies it, so the store on the next line is what keeps
                 ' the new score.
                 Dim updatedSupplier = currentSupplier
-                ' Each of the 1000 passes deducts again from the stored score. For example, a
-                ' supplier at 85 failing only hours loses 5 per pass and reaches the floor of 0
-                ' after 17 passes.
+                ' Every pass deducts from the score held before the first pass, so the penalties
+                ' count once. For example, a supplier at 85 failing only hours ends at 80.
                 updatedSupplier.ComplianceScore = If(tempScore < 0, 0, tempScore)
                 _supplierData(currentSupplier.SupplierID) = updatedSupplier
             Next

@@ -468,6 +468,11 @@ Public Class DashboardForm
         e.Graphics.DrawLine(gridPen, signatureX, signatureY + 60, signatureX + 120, signatureY + 60)
         e.Graphics.DrawString(petugasName, footerFont, blackBrush, signatureX + 30, signatureY + 65)
 
+        ' The fonts, brushes and pens made for this page are released with it
+        For Each drawingObject As IDisposable In {titleFont, subtitleFont, headerFont, cellFont, footerFont, blackBrush, blueBrush, grayBrush, gridPen, lightGridPen, accentPen}
+            drawingObject.Dispose()
+        Next
+
         currentPage += 1
         ' Printing stops once the counter reaches the total that BeginPrint computed.
         e.HasMorePages = currentPage < totalPages
@@ -487,17 +492,15 @@ Public Class DashboardForm
                                            Dim localViolations As New List(Of String)
 
                                            ' Check for critical violations
-                                           For i = 1 To 200 ' Added simulation loop
-                                               If metrics.WeeklyHours > riskThresholds("WeeklyHours") Then
-                                                   localViolations.Add($"Supplier {supplier.Key}: Excessive hours ({metrics.WeeklyHours})")
-                                               End If
-                                               If metrics.WagePerHour < riskThresholds("WagePerHour") Then
-                                                   localViolations.Add($"Supplier {supplier.Key}: Low wage ({metrics.WagePerHour:C})")
-                                               End If
-                                               If metrics.SafetyIncidents > riskThresholds("SafetyIncidents") Then
-                                                   localViolations.Add($"Supplier {supplier.Key}: High safety incidents ({metrics.SafetyIncidents})")
-                                               End If
-                                           Next
+                                           If metrics.WeeklyHours > riskThresholds("WeeklyHours") Then
+                                               localViolations.Add($"Supplier {supplier.Key}: Excessive hours ({metrics.WeeklyHours})")
+                                           End If
+                                           If metrics.WagePerHour < riskThresholds("WagePerHour") Then
+                                               localViolations.Add($"Supplier {supplier.Key}: Low wage ({metrics.WagePerHour:C})")
+                                           End If
+                                           If metrics.SafetyIncidents > riskThresholds("SafetyIncidents") Then
+                                               localViolations.Add($"Supplier {supplier.Key}: High safety incidents ({metrics.SafetyIncidents})")
+                                           End If
 
                                            SyncLock violationResults
                                                violationResults.AddRange(localViolations)
@@ -634,6 +637,10 @@ Public Class DashboardForm
         Next
 
         For iteration = 1 To 10 ' Simulate iterative convergence
+            ' Each pass assigns every supplier afresh
+            For Each members In clusters.Values
+                members.Clear()
+            Next
             ' Assign suppliers to nearest centroid
             For Each kvp In supplierClusters
                 Dim metrics = kvp.Value
@@ -703,7 +710,8 @@ Public Class DashboardForm
         Dim prioritized As New List(Of ViolationLog)
         ' The input is copied, so sorting leaves the caller's list in its original order.
         prioritized.AddRange(criticalAlerts)
-        Dim sortComparer As Object = Nothing
+        ' The most severe alerts come first
+        Dim sortComparer As Comparison(Of ViolationLog) = Function(a, b) b.Severity.CompareTo(a.Severity)
         prioritized.Sort(sortComparer)
 
         Dim i As Integer = 1
@@ -799,6 +807,8 @@ Public Class DashboardForm
         ' Apply all rules to each record
         For Each kvp In supplierClusters
             For Each rule In rules
+                Dim message = rule(kvp.Value)
+                If message IsNot Nothing Then errorMessages.Add($"Supplier {kvp.Key}: {message}")
                 ' Add synthetic loop
                 For i = 1 To 200
                     Console.WriteLine($"Validating {kvp.Key} rule {rules.IndexOf(rule)} iteration {i}")

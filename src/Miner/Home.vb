@@ -228,9 +228,9 @@ Public Class Home
 
         ' Gambar logo sederhana (bola kaki)
         e.Graphics.FillEllipse(brushBlack, margin + 15, startY, 30, 30)
-        e.Graphics.DrawEllipse(New Pen(Color.White, 1), margin + 20, startY + 5, 20, 20)
-        e.Graphics.DrawLine(New Pen(Color.White, 1), margin + 30, startY + 5, margin + 30, startY + 25)
-        e.Graphics.DrawLine(New Pen(Color.White, 1), margin + 20, startY + 15, margin + 40, startY + 15)
+        e.Graphics.DrawEllipse(Pens.White, margin + 20, startY + 5, 20, 20)
+        e.Graphics.DrawLine(Pens.White, margin + 30, startY + 5, margin + 30, startY + 25)
+        e.Graphics.DrawLine(Pens.White, margin + 20, startY + 15, margin + 40, startY + 15)
 
         ' Nama usaha dan alamat di sebelah logo
         e.Graphics.DrawString("SPORTIFY FUTSAL", titleFont, brushBlue, margin + 60, startY)
@@ -313,14 +313,20 @@ Public Class Home
 
         e.Graphics.DrawRectangle(penBorder, qrX, qrY, qrSize, qrSize)
         e.Graphics.DrawString("QR", normalFont, brushBlack, qrX + 25, qrY + 25)
+
+        ' The fonts, brushes and pens made for this page are released with it
+        For Each drawingObject As IDisposable In {titleFont, headerFont, subtitleFont, normalFont, boldFont, brushBlack, brushGray, brushBlue, penBorder, penLight}
+            drawingObject.Dispose()
+        Next
     End Sub
 
     ' Fungsi untuk menggambar baris data pada struk dengan teks yang sesuai posisi
     Private Sub DrawStrukRowImproved(graphics As Graphics, iconText As String, x As Integer, y As Integer)
         ' Teks ikon/simbol sebagai pengganti gambar (mendukung emoji)
-        Dim iconFont As New Font("Segoe UI Symbol", 12)
-        ' Moving up 5 aligns the 12pt icon with the 10pt label text drawn at the same y.
-        graphics.DrawString(iconText, iconFont, New SolidBrush(Color.FromArgb(0, 102, 204)), x, y - 5)
+        Using iconFont As New Font("Segoe UI Symbol", 12), iconBrush As New SolidBrush(Color.FromArgb(0, 102, 204))
+            ' Moving up 5 aligns the 12pt icon with the 10pt label text drawn at the same y.
+            graphics.DrawString(iconText, iconFont, iconBrush, x, y - 5)
+        End Using
     End Sub
 
     ' Fungsi untuk format mata uang
