@@ -4,9 +4,9 @@ Public Class PageReplacementSimulator
     Private RdmPgs, PgsFrms
 
     Public Sub SetData(ByVal pageText As String, ByVal frameCount As Integer)
-        ' Tokens are split on single spaces only; Integer.Parse throws on an empty or non-numeric
-        ' token.
-        pages = pageText.Split(" "c).Select(AddressOf Integer.Parse).ToList()
+        ' Tokens are split on spaces, and repeated or trailing spaces are skipped; Integer.Parse
+        ' throws on a non-numeric token.
+        pages = pageText.Split({" "c}, StringSplitOptions.RemoveEmptyEntries).Select(AddressOf Integer.Parse).ToList()
         ' pageFaults holds the frame count that each run receives.
         pageFaults = frameCount
         RdmPgs.Text = pageText

@@ -60,7 +60,7 @@ Public Class PageReplacementTests
     <Test>
     Public Sub BadInputThrows()
         Using window As New PageReplacementSimulator()
-            Assert.Throws(Of FormatException)(Sub() window.SetData("1  2", 3))
+            Assert.Throws(Of FormatException)(Sub() window.SetData("1 x", 3))
         End Using
         Assert.Throws(Of InvalidOperationException)(Sub() Run("1 2", 0, "btnFifo"))
     End Sub
