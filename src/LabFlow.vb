@@ -314,8 +314,6 @@ Public Class LabFlow
         Return report.ToString()
     End Function
 
-    '-------------LINQ Implementation-------------
-
     Public Function HasResults() As Boolean
         SyncLock _sync
             Return _simulatedResults.Values.Any(Function(value) value > 0)
