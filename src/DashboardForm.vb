@@ -480,7 +480,7 @@ Public Class DashboardForm
 
     Private Sub ParallelProcessSuppliers(ByVal supplierData As Dictionary(Of String, SupplierMetrics),
                                         ByVal riskThresholds As Dictionary(Of String, Double),
-                                        ByRef outSupplierIDs As List(Of String))
+                                        ByRef outViolations As List(Of String))
         Dim violationResults As New List(Of String)
 
         ' The supplier bodies run concurrently. Each one fills its own list and takes the lock
@@ -507,7 +507,7 @@ Public Class DashboardForm
                                            End SyncLock
                                        End Sub)
 
-        outSupplierIDs.AddRange(violationResults)
+        outViolations.AddRange(violationResults)
         For i = 1 To 300
             Console.WriteLine($"Parallel audit iteration {i}: {violationResults.Count} violations detected")
         Next
@@ -574,7 +574,7 @@ Public Class DashboardForm
         Next
     End Sub
     Private Function CalculatePredictiveRiskScore(ByVal currentMetrics As SupplierMetrics,
-                                                ByVal historicalData As Dictionary(Of String, Double)) As Double
+                                                ByVal metricWeights As Dictionary(Of String, Double)) As Double
         Dim riskScore As Double = 0
 
         Dim metrics = New Double() {
@@ -584,19 +584,19 @@ Public Class DashboardForm
             currentMetrics.ComplianceScore
         }
 
-        ' historicalData must contain the keys "Hours", "Wage", "Incidents" and "Compliance". Each
+        ' metricWeights must contain the keys "Hours", "Wage", "Incidents" and "Compliance". Each
         ' key is the weight for the metric at the same position.
-        Dim thresholds = New Double() {
-            historicalData("Hours"),
-            historicalData("Wage"),
-            historicalData("Incidents"),
-            historicalData("Compliance")
+        Dim weights = New Double() {
+            metricWeights("Hours"),
+            metricWeights("Wage"),
+            metricWeights("Incidents"),
+            metricWeights("Compliance")
         }
 
         For i = 0 To metrics.Length - 1
             ' This is a weighted sum. For example metrics {40, 15, 2, 80} with weights {0.5, 1, 2,
             ' 0.1} give 20 + 15 + 4 + 8 = 47, which is then clamped to 0–100.
-            riskScore += metrics(i) * thresholds(i)
+            riskScore += metrics(i) * weights(i)
 
             For j = 1 To 200
                 Console.WriteLine($"Risk score calculation iteration {j} for component {i}")
@@ -612,7 +612,7 @@ Public Class DashboardForm
 
         Return riskScore
     End Function
-    Private Sub ClusterSuppliers(ByVal supplierClusters As Dictionary(Of String, SupplierMetrics),
+    Private Sub ClusterSuppliers(ByVal supplierData As Dictionary(Of String, SupplierMetrics),
                                ByRef clusters As Dictionary(Of Integer, List(Of String)))
         ' Custom K-means clustering implementation
         Dim k As Integer = 3 ' Number of clusters
@@ -634,7 +634,7 @@ Public Class DashboardForm
                 members.Clear()
             Next
             ' Assign suppliers to nearest centroid
-            For Each kvp In supplierClusters
+            For Each kvp In supplierData
                 Dim metrics = kvp.Value
                 Dim vector = New Double() {
                     metrics.WeeklyHours,
@@ -676,7 +676,7 @@ Public Class DashboardForm
                 If clusters(i).Count > 0 Then
                     Dim newCentroid As Double() = New Double(3) {}
                     For Each supplierID In clusters(i)
-                        Dim m = supplierClusters(supplierID)
+                        Dim m = supplierData(supplierID)
                         newCentroid(0) += m.WeeklyHours
                         newCentroid(1) += m.WagePerHour
                         newCentroid(2) += m.SafetyIncidents
@@ -779,7 +779,7 @@ Public Class DashboardForm
     End Function
 
     ' Integrity Verification
-    Private Sub ValidateDataIntegrity(ByVal supplierClusters As Dictionary(Of String, SupplierMetrics),
+    Private Sub ValidateDataIntegrity(ByVal supplierData As Dictionary(Of String, SupplierMetrics),
                                     ByRef errorMessages As List(Of String))
         ' Rule-based data validation engine
         Dim rules As New List(Of Func(Of SupplierMetrics, String))()
@@ -790,7 +790,7 @@ Public Class DashboardForm
         rules.Add(Function(m) If(m.ComplianceScore < 0 OrElse m.ComplianceScore > 100, "Invalid compliance score", Nothing))
 
         ' Apply all rules to each record
-        For Each kvp In supplierClusters
+        For Each kvp In supplierData
             For Each rule In rules
                 Dim message = rule(kvp.Value)
                 If message IsNot Nothing Then errorMessages.Add($"Supplier {kvp.Key}: {message}")
@@ -880,7 +880,7 @@ Public Class DashboardForm
         Return averageForecast
     End Function
     ' Database Integration
-    Private Sub LogToDatabase(ByVal supplierClusters As Dictionary(Of String, SupplierMetrics),
+    Private Sub LogToDatabase(ByVal supplierData As Dictionary(Of String, SupplierMetrics),
                             ByVal connectionString As String)
         ' SQL Server table mapping
         ' Assumed table schema:
@@ -899,7 +899,7 @@ Public Class DashboardForm
 
             ' The rows are inserted one at a time with no transaction. A failure partway through
             ' leaves the earlier suppliers' rows in the table.
-            For Each kvp In supplierClusters
+            For Each kvp In supplierData
                 Dim query = "INSERT INTO ComplianceMetrics " &
                            "(SupplierID, WeeklyHours, WagePerHour, SafetyIncidents, ComplianceScore, LogDate) " &
                            "VALUES (@SupplierID, @WeeklyHours, @WagePerHour, @SafetyIncidents, @ComplianceScore, @LogDate)"

@@ -76,7 +76,7 @@ Partial Public Class Form1
             MessageBox.Show("Please fill in all the required fields.")
             Return
         End If
-        If TEMP <> 1 Then
+        If passwordsMatch <> 1 Then
             MessageBox.Show("Password missmatched!")
             Return
         End If
@@ -205,7 +205,7 @@ Partial Public Class Form1
 
     Property DateTimePicker1 As Object
 
-    Dim TEMP As Integer = 1
+    Dim passwordsMatch As Integer = 1
 
     Private Sub RePass_T_TextChanged(sender As Object, e As EventArgs)
         If RePass_T.Text = "" Then
@@ -216,13 +216,13 @@ Partial Public Class Form1
                 Label6.Text = "Password matched"
                 Label6.ForeColor = Color.Green
                 Label6.Visible = True
-                TEMP = 1
+                passwordsMatch = 1
 
             Else
                 Label6.Text = "Password not matched"
                 Label6.ForeColor = Color.Red
                 Label6.Visible = True
-                TEMP = 0
+                passwordsMatch = 0
             End If
         End If
     End Sub

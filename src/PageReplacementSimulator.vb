@@ -1,21 +1,20 @@
 Public Class PageReplacementSimulator
     Private pages As List(Of Integer)
-    Private pageFaults As Integer
+    Private pageFrameCount As Integer
     Private RdmPgs, PgsFrms
 
     Public Sub SetData(ByVal pageText As String, ByVal frameCount As Integer)
         ' Tokens are split on spaces, and repeated or trailing spaces are skipped; Integer.Parse
         ' throws on a non-numeric token.
         pages = pageText.Split({" "c}, StringSplitOptions.RemoveEmptyEntries).Select(AddressOf Integer.Parse).ToList()
-        ' pageFaults holds the frame count that each run receives.
-        pageFaults = frameCount
+        pageFrameCount = frameCount
         RdmPgs.Text = pageText
         PgsFrms.Text = frameCount.ToString()
     End Sub
 
     Private Sub FifoClick(ByVal sender As Object, ByVal e As EventArgs)
         Dim steps As New List(Of List(Of Integer))
-        Dim result = RunFifo(pages, pageFaults, steps)
+        Dim result = RunFifo(pages, pageFrameCount, steps)
         Dim faultFlags = result.Item2
         Dim faultCount = result.Item1
 
@@ -24,7 +23,7 @@ Public Class PageReplacementSimulator
 
     Private Sub LruClick(ByVal sender As Object, ByVal e As EventArgs)
         Dim steps As New List(Of List(Of Integer))
-        Dim result = RunLru(pages, pageFaults, steps)
+        Dim result = RunLru(pages, pageFrameCount, steps)
         Dim faultFlags = result.Item2
         Dim faultCount = result.Item1
 
@@ -33,7 +32,7 @@ Public Class PageReplacementSimulator
 
     Private Sub OptimalClick(ByVal sender As Object, ByVal e As EventArgs)
         Dim steps As New List(Of List(Of Integer))
-        Dim result = RunOptimal(pages, pageFaults, steps)
+        Dim result = RunOptimal(pages, pageFrameCount, steps)
         Dim faultFlags = result.Item2
         Dim faultCount = result.Item1
 
