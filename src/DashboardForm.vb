@@ -137,7 +137,7 @@ Public Class DashboardForm
                 End If
 
             Case "Edit"
-                Dim frm As Object = New EditPemesananForm()
+                Dim frm As New EditPemesananForm()
                 frm.IdPemesanan = Convert.ToInt32(selectedId)
                 If frm.ShowDialog() = DialogResult.OK Then
                     LoadDashboardData()
@@ -161,7 +161,7 @@ Public Class DashboardForm
 
     Private Sub btnAdd_Click(sender As Object, e As EventArgs)
         ' The dialog is disposed as soon as it closes, whatever its result.
-        Using frmAdd As Object = New EditPemesananForm()
+        Using frmAdd As New EditPemesananForm()
             If frmAdd.ShowDialog() = DialogResult.OK Then
                 LoadDashboardData()
             End If
@@ -1015,7 +1015,6 @@ Public Class DashboardForm
                             Dim jamSelesai As TimeSpan = CType(reader("jam_selesai"), TimeSpan)
                             Dim tanggal As DateTime = Convert.ToDateTime(reader("tanggal"))
                             dtpJamMulai.Value = tanggal.Add(jamMulai)
-                            Dim waktuSelesai As DateTime = tanggal.Add(jamSelesai)
 
                             Dim totalJam As Integer = (jamSelesai - jamMulai).Hours
                             Dim totalMenit As Integer = (jamSelesai - jamMulai).Minutes

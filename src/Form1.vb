@@ -22,13 +22,13 @@ Partial Public Class Form1
         Label12.Text = "Please remember your userID"
         Label6.Visible = False
         Dim rng As Random = New Random
-        UID = CInt(rng.Next(1000, 9999).ToString())
+        UID = rng.Next(1000, 9999)
         uid_T.Text = UID
 
     End Sub
     'sign up
     Private Sub Signup_Click(sender As Object, e As EventArgs)
-        Dim SignUpPage As Object = New Form1()
+        Dim SignUpPage As New Form1()
         SignUpPage.Show()
 
     End Sub
@@ -155,7 +155,7 @@ Partial Public Class Form1
 
                 MessageBox.Show("User information inserted successfully.")
                 MessageBox.Show("Remember your user id,your user id is: " & UID)
-                Dim accountInfoForm As Object = New LabFlow.LabDataProcessor.clsLogin()
+                Dim accountInfoForm As New LabFlow.LabDataProcessor.clsLogin()
                 accountInfoForm.Show()
 
             Catch ex As Exception

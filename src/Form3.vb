@@ -18,7 +18,7 @@ Public Class Form3
 
 
     Private Sub Cbut_Click(sender As Object, e As EventArgs)
-        Dim changeform As Object = New LabFlow.LabDataProcessor()
+        Dim changeform As New LabFlow.LabDataProcessor()
         changeform.Show()
     End Sub
 End Class

@@ -476,8 +476,7 @@ Public Class LabFlow
         End Function
 
         Public Function IsPassingScore(ByVal score As Double) As Boolean
-            Dim passed = Function(s As Double) s >= 75 AndAlso s <= 100
-            Return passed(score)
+            Return score >= 75 AndAlso score <= 100
         End Function
 
         Public Function IsWithinRange(ByVal score As Double, ByVal minAllowed As Double, ByVal maxAllowed As Double) As Boolean
